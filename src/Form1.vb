@@ -679,6 +679,17 @@ Public Class Form1
         e.Effect = DragDropEffects.Move
     End Sub
 
+    '並び替え(ドラッグ開始位置の記録)
+    Private Sub DataGridView1_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs)
+        rowIndexFromMouseDown = DataGridView1.HitTest(e.X, e.Y).RowIndex
+        If (rowIndexFromMouseDown <> -1) Then
+            Dim dragSize As Size = SystemInformation.DragSize
+            dragBoxFromMouseDown = New Rectangle(New Point(e.X - (dragSize.Width \ 2), e.Y - (dragSize.Height \ 2)), dragSize)
+        Else
+            dragBoxFromMouseDown = Rectangle.Empty
+        End If
+    End Sub
+
     '並び替え
     Private Sub DataGridView1_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles DataGridView1.MouseMove
         If ((e.Button And MouseButtons.Left) = MouseButtons.Left _
