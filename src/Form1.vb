@@ -1118,13 +1118,13 @@ Public Class Form1
         ' watcher does not read, so stdout and stderr do not feed Push, List1Index and ListBox1 at
         ' the same time. It goes back to 0 only after stdout reaches end of stream.
         stdIn = 1       'Error書込みをSleep
-        Do
+        Do While Not reader.EndOfStream()
             ' Invoke blocks this thread until the UI thread runs the writer, so characters reach
             ' WriteListBox1 one at a time and in order. Button5's DoEvents loop is what services
             ' these calls.
             Me.Invoke(WriteListBox1Instance, reader.Read())
 
-        Loop While Not reader.EndOfStream()
+        Loop
         reader.Close()
         stdIn = 0
         Return
@@ -1143,11 +1143,11 @@ Public Class Form1
             Thread.Sleep(10)
         Loop While (stdIn <> 0)
 
-        Do
+        Do While Not reader.EndOfStream
 
             Me.Invoke(WriteListBox1ErrorInstance, reader.Read())
 
-        Loop While Not reader.EndOfStream
+        Loop
         reader.Close()
         Return
 
