@@ -52,6 +52,12 @@ Public Class Form1Tests
         Return list.ToArray()
     End Function
 
+    ''' <summary>Both lists hold these files of dir in this order, each with its output name beside it.</summary>
+    Private Sub AssertListed(ParamArray files As String())
+        Assert.Equal(files.Select(Function(n) F(n)), Names(form.DataGridView1))
+        Assert.Equal(files.Select(Function(n) dir & "\" & Path.GetFileNameWithoutExtension(n) & ".000.ts"), Names(form.DataGridView2))
+    End Sub
+
     Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
         target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, {e})
     End Sub
@@ -113,8 +119,7 @@ Public Class Form1Tests
                End Sub)
         form.Button2.PerformClick()
 
-        Assert.Equal({F("b.ts")}, Names(form.DataGridView1))
-        Assert.Equal({dir & "\b.000.ts"}, Names(form.DataGridView2))
+        AssertListed("b.ts")
     End Sub
 
     <Fact>
@@ -122,11 +127,10 @@ Public Class Form1Tests
         Open()
         DropFiles(form, F("b.ts"), F("notes.txt"), F("sub"))
         DropFiles(form, F("a.ts"))
-        Assert.Equal({F("a.ts")}, Names(form.DataGridView1))
+        AssertListed("a.ts")
 
         DropFiles(form.DataGridView1, F("b.ts"), F("notes.txt"))
-        Assert.Equal({F("a.ts"), F("b.ts")}, Names(form.DataGridView1))
-        Assert.Equal({dir & "\a.000.ts", dir & "\b.000.ts"}, Names(form.DataGridView2))
+        AssertListed("a.ts", "b.ts")
     End Sub
 
     <Fact>
@@ -148,8 +152,7 @@ Public Class Form1Tests
         form.DataGridView1.Rows(0).Selected = True
         form.Button4.PerformClick()
 
-        Assert.Equal({F("b.ts")}, Names(form.DataGridView1))
-        Assert.Equal({dir & "\b.000.ts"}, Names(form.DataGridView2))
+        AssertListed("b.ts")
     End Sub
 
     <Fact>
@@ -159,12 +162,10 @@ Public Class Form1Tests
         Dim headerClick As New DataGridViewCellMouseEventArgs(0, -1, 5, 5, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
 
         Raise(form.DataGridView1, "OnColumnHeaderMouseClick", headerClick)
-        Assert.Equal({F("a.ts"), F("b.ts")}, Names(form.DataGridView1))
-        Assert.Equal({dir & "\a.000.ts", dir & "\b.000.ts"}, Names(form.DataGridView2))
+        AssertListed("a.ts", "b.ts")
 
         Raise(form.DataGridView1, "OnColumnHeaderMouseClick", headerClick)
-        Assert.Equal({F("b.ts"), F("a.ts")}, Names(form.DataGridView1))
-        Assert.Equal({dir & "\b.000.ts", dir & "\a.000.ts"}, Names(form.DataGridView2))
+        AssertListed("b.ts", "a.ts")
     End Sub
 
     <Fact>
@@ -178,8 +179,7 @@ Public Class Form1Tests
         Raise(grid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, fromRow.X + 5, fromRow.Y + 5, 0))
         Raise(grid, "OnDragDrop", New DragEventArgs(New DataObject(grid.Rows(0)), 0, toRow.X, toRow.Y, DragDropEffects.Move, DragDropEffects.Move))
 
-        Assert.Equal({F("b.ts"), F("a.ts")}, Names(grid))
-        Assert.Equal({dir & "\b.000.ts", dir & "\a.000.ts"}, Names(form.DataGridView2))
+        AssertListed("b.ts", "a.ts")
     End Sub
 
     <Fact>
