@@ -46,21 +46,26 @@ intptr_t CreateToolhelp32Snapshot(uint32_t dwFlags, uint32_t th32ProcessID)
     if (!dir)
         return INVALID_HANDLE_VALUE;
     snap = malloc(sizeof *snap + size * sizeof(uint32_t));
-    if (snap)
-        snap->count = snap->next = 0;
-    while (snap && (e = readdir(dir)) != NULL) {
+    if (!snap) {
+        closedir(dir);
+        return INVALID_HANDLE_VALUE;
+    }
+    snap->count = snap->next = 0;
+    while ((e = readdir(dir)) != NULL) {
+        Snapshot *bigger;
         if (!isdigit((unsigned char)e->d_name[0]))
             continue;
         if (snap->count == size) {
-            size *= 2;
-            snap = realloc(snap, sizeof *snap + size * sizeof(uint32_t));
-            if (!snap)
+            bigger = realloc(snap, sizeof *snap + 2 * size * sizeof(uint32_t));
+            if (!bigger)
                 break;
+            snap = bigger;
+            size *= 2;
         }
         snap->pids[snap->count++] = (uint32_t)strtoul(e->d_name, NULL, 10);
     }
     closedir(dir);
-    return snap ? (intptr_t)snap : INVALID_HANDLE_VALUE;
+    return (intptr_t)snap;
 }
 
 int Process32Next(intptr_t hSnapshot, PROCESSENTRY32 *lppe)
