@@ -423,8 +423,8 @@ Public Class Form1
 
                     WriteListBox1ErrorString(vbCrLf & ex.Message & vbCrLf)
 
-                    p.Close()
-                    p.Dispose()
+                    p?.Close()
+                    p?.Dispose()
                     p = Nothing
 
                     ' A failure on one file stops the whole batch; later rows are not run.
@@ -516,7 +516,7 @@ Public Class Form1
         ForeColorDataGridView2(3, dgvRowIndex, Color.Red)
         DataGridView2(3, dgvRowIndex).Value = "強制終了"
 
-        Me.ControlBox = True    '×ボタン許可
+        Me.ControlBox = Not bIsExecute    '×ボタンは残りの行が終わるまで禁止
 
 
     End Sub
@@ -609,7 +609,7 @@ Public Class Form1
             rowIndexOfItemUnderMouseToDrop =
                 DataGridView1.HitTest(clientPoint.X, clientPoint.Y).RowIndex
 
-            If (e.Effect = DragDropEffects.Move) Then
+            If (e.Effect = DragDropEffects.Move AndAlso rowIndexOfItemUnderMouseToDrop <> -1) Then
 
                 Dim rowToMove As DataGridViewRow =
                     CType(e.Data.GetData(GetType(DataGridViewRow)),
@@ -628,7 +628,7 @@ Public Class Form1
             DataGridView1.ClearSelection()
             DataGridView2.ClearSelection()
 
-        Else
+        ElseIf (e.Data.GetDataPresent(DataFormats.FileDrop)) Then
 
             Dim fs As String() = CType(e.Data.GetData(DataFormats.FileDrop, False), String())
 
@@ -791,9 +791,13 @@ Public Class Form1
             bf.Binder = New SettingsBinder()
             Dim fs As New FileStream(fileName, FileMode.Open)
 
-            '設定データの読み込み
-            loadSettings = CType(bf.Deserialize(fs), Settings)
-            fs.Close()
+            '設定データの読み込み(壊れていれば空の設定)
+            Try
+                loadSettings = CType(bf.Deserialize(fs), Settings)
+            Catch ex As SerializationException
+            Finally
+                fs.Close()
+            End Try
 
             srcPath = loadSettings.srcPath
             dstPath = loadSettings.dstPath
@@ -1259,6 +1263,7 @@ Public Class Form1
 
                 sTmp.Append(ChrW(Value))
         End Select
+        g.Dispose()
     End Sub
 
     ''' <summary>
@@ -1341,7 +1346,7 @@ Public Class Form1
                     ' its status text.
                     ForeColorDataGridView2(1, dgvRowIndex, Color.Red)
                     DataGridView2(1, dgvRowIndex).Value = sTmpE.ToString
-                    ItemWidth = CInt(g.MeasureString(strDGV, DataGridView2.Font, Integer.MaxValue, f).Width)
+                    ItemWidth = CInt(g.MeasureString(sTmpE.ToString, DataGridView2.Font, Integer.MaxValue, f).Width)
                     If (DataGridView2.Columns(1).Width < ItemWidth) Then
                         DataGridView2.Columns(1).Width = ItemWidth
                     End If
@@ -1363,7 +1368,7 @@ Public Class Form1
 
                     ForeColorDataGridView2(1, dgvRowIndex, Color.Red)
                     DataGridView2(1, dgvRowIndex).Value = sTmpE.ToString
-                    ItemWidth = CInt(g.MeasureString(strDGV, DataGridView2.Font, Integer.MaxValue, f).Width)
+                    ItemWidth = CInt(g.MeasureString(sTmpE.ToString, DataGridView2.Font, Integer.MaxValue, f).Width)
                     If (DataGridView2.Columns(1).Width < ItemWidth) Then
                         DataGridView2.Columns(1).Width = ItemWidth
                     End If
@@ -1375,6 +1380,7 @@ Public Class Form1
                 sTmpE.Append(ChrW(Value))
 
         End Select
+        g.Dispose()
     End Sub
 
     ''' <summary>
@@ -1411,7 +1417,7 @@ Public Class Form1
 
                     ForeColorDataGridView2(1, dgvRowIndex, Color.Red)
                     DataGridView2(1, dgvRowIndex).Value = sTmpES.ToString
-                    ItemWidth = CInt(g.MeasureString(strDGV, DataGridView2.Font, Integer.MaxValue, f).Width)
+                    ItemWidth = CInt(g.MeasureString(sTmpES.ToString, DataGridView2.Font, Integer.MaxValue, f).Width)
                     If (DataGridView2.Columns(1).Width < ItemWidth) Then
                         DataGridView2.Columns(1).Width = ItemWidth
                     End If
@@ -1429,13 +1435,14 @@ Public Class Form1
 
                 ForeColorDataGridView2(1, dgvRowIndex, Color.Red)
                 DataGridView2(1, dgvRowIndex).Value = sTmpES.ToString
-                ItemWidth = CInt(g.MeasureString(strDGV, DataGridView2.Font, Integer.MaxValue, f).Width)
+                ItemWidth = CInt(g.MeasureString(sTmpES.ToString, DataGridView2.Font, Integer.MaxValue, f).Width)
                 If (DataGridView2.Columns(1).Width < ItemWidth) Then
                     DataGridView2.Columns(1).Width = ItemWidth
                 End If
 
                 sTmpES.Remove(0, sTmpES.Length)
         End Select
+        g.Dispose()
     End Sub
 
 #End Region

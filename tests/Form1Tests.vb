@@ -131,6 +131,10 @@ Public Class Form1Tests
 
         DropFiles(form.DataGridView1, F("b.ts"), F("notes.txt"))
         AssertListed("a.ts", "b.ts")
+
+        ' 文字列のドロップは何もしない
+        Raise(form.DataGridView1, "OnDragDrop", New DragEventArgs(New DataObject(DataFormats.Text, "a.ts"), 0, 0, 0, DragDropEffects.All, DragDropEffects.Move))
+        AssertListed("a.ts", "b.ts")
     End Sub
 
     <Fact>
@@ -180,6 +184,12 @@ Public Class Form1Tests
         Raise(grid, "OnDragDrop", New DragEventArgs(New DataObject(grid.Rows(0)), 0, toRow.X, toRow.Y, DragDropEffects.Move, DragDropEffects.Move))
 
         AssertListed("b.ts", "a.ts")
+
+        ' 見出しの上に落とした行は動かない
+        Dim header As Point = grid.PointToScreen(New Point(5, 5))
+        Raise(grid, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, fromRow.X + 5, fromRow.Y + 5, 0))
+        Raise(grid, "OnDragDrop", New DragEventArgs(New DataObject(grid.Rows(0)), 0, header.X, header.Y, DragDropEffects.Move, DragDropEffects.Move))
+        AssertListed("b.ts", "a.ts")
     End Sub
 
     <Fact>
@@ -208,12 +218,12 @@ Public Class Form1Tests
     Public Sub Job9_AnErrorLineOfTheFixerTurnsItsRowRed()
         Open()
         DropFiles(form, F("a.ts"), F("b.ts"))
-        File.Delete(F("a.ts"))
+        File.Delete(F("b.ts"))
         form.Button5.PerformClick()
 
-        Assert.StartsWith("入力ファイルを読めません", form.DataGridView2(1, 0).Value)
-        Assert.Equal(Color.Red, form.DataGridView2(1, 0).Style.ForeColor)
-        Assert.Equal("PCR,PTS,DTS 更新完了 100%", form.DataGridView2(1, 1).Value)
+        Assert.Equal("PCR,PTS,DTS 更新完了 100%", form.DataGridView2(1, 0).Value)
+        Assert.StartsWith("入力ファイルを読めません", form.DataGridView2(1, 1).Value, StringComparison.Ordinal)
+        Assert.Equal(Color.Red, form.DataGridView2(1, 1).Style.ForeColor)
     End Sub
 
     <Fact>
@@ -237,17 +247,21 @@ Public Class Form1Tests
     <Fact>
     Public Sub Job10_ForceStopEndsTheFixerAndMarksTheRow()
         Open()
-        DropFiles(form, F("a.ts"))
+        DropFiles(form, F("a.ts"), F("b.ts"))
+        Dim closable As Boolean = True
         Dim t As New Timer() With {.Interval = 50}
         AddHandler t.Tick, Sub()
                                If form.Button5.Text.EndsWith("%") Then
                                    t.Stop()
                                    form.Button6.PerformClick()
+                                   closable = form.ControlBox
                                End If
                            End Sub
         t.Start()
         form.Button5.PerformClick()
 
+        ' 残りの行の実行中は閉じられない
+        Assert.False(closable)
         Assert.Equal("強制終了", form.DataGridView2(3, 0).Value)
         Assert.Equal(Color.Red, form.DataGridView2(3, 0).Style.ForeColor)
         Assert.Matches("^(PAT,PMT,GOP,PCR 検索中|PCR,PTS,DTS 更新中)$", form.DataGridView2(1, 0).Value)
