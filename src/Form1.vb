@@ -246,20 +246,17 @@ Public Class Form1
     ''' <remarks></remarks>
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
 
-        Dim DataGridView1_TBC = DataGridView1
-        Dim DataGridView2_TBC = DataGridView2
-
-        If (DataGridView1_TBC.SelectedRows.Count < 1) Then
+        If (DataGridView1.SelectedRows.Count < 1) Then
             Return
         End If
 
-        For Each item As DataGridViewRow In DataGridView1_TBC.SelectedRows
+        For Each item As DataGridViewRow In DataGridView1.SelectedRows
             If (item.IsNewRow = False) Then
                 ' The DataGridView2 row must be removed first. item.Index is still valid here, but
                 ' it is -1 once Rows.Remove has taken the row out of DataGridView1. Both grids
                 ' must lose the same index to stay row-aligned.
-                DataGridView2_TBC.Rows.RemoveAt(item.Index)
-                DataGridView1_TBC.Rows.Remove(item)
+                DataGridView2.Rows.RemoveAt(item.Index)
+                DataGridView1.Rows.Remove(item)
             End If
         Next
 
@@ -274,50 +271,50 @@ Public Class Form1
         Dim i As Integer
 
         For i = 0 To DataGridView1.Rows.Count - 1
-            cellWidth = CInt(g.MeasureString(DataGridView1_TBC(0, i).Value, DataGridView1_TBC.Font, Integer.MaxValue, f).Width)
+            cellWidth = CInt(g.MeasureString(DataGridView1(0, i).Value, DataGridView1.Font, Integer.MaxValue, f).Width)
             If (maxWidth < cellWidth) Then
                 maxWidth = cellWidth
             End If
-            cellWidth = CInt(g.MeasureString(DataGridView2_TBC(0, i).Value, DataGridView2_TBC.Font, Integer.MaxValue, f).Width)
+            cellWidth = CInt(g.MeasureString(DataGridView2(0, i).Value, DataGridView2.Font, Integer.MaxValue, f).Width)
             If (maxWidth2 < cellWidth) Then
                 maxWidth2 = cellWidth
             End If
-            cellWidth = CInt(g.MeasureString(DataGridView2_TBC(1, i).Value, DataGridView2_TBC.Font, Integer.MaxValue, f).Width)
+            cellWidth = CInt(g.MeasureString(DataGridView2(1, i).Value, DataGridView2.Font, Integer.MaxValue, f).Width)
             If (maxWidth3 < cellWidth) Then
                 maxWidth3 = cellWidth
             End If
         Next
 
-        If (DataGridView1_TBC.Width < DataGridView1_TBC.Columns(0).Width + DataGridView1_TBC.Columns(1).Width + DataGriedViewScrollBWidth) Then
-            cellWidth = DataGridView1_TBC.Width - DataGridView1_TBC.Columns(1).Width - DataGriedViewScrollBWidth
+        If (DataGridView1.Width < DataGridView1.Columns(0).Width + DataGridView1.Columns(1).Width + DataGriedViewScrollBWidth) Then
+            cellWidth = DataGridView1.Width - DataGridView1.Columns(1).Width - DataGriedViewScrollBWidth
             If (maxWidth < cellWidth) Then
-                DataGridView1_TBC.Columns(0).Width = cellWidth
+                DataGridView1.Columns(0).Width = cellWidth
             End If
         End If
 
-        If (DataGridView2_TBC.Width < DataGridView2_TBC.Columns(0).Width + DataGridView2_TBC.Columns(1).Width + DataGridView2_TBC.Columns(2).Width + DataGridView2_TBC.Columns(3).Width + DataGriedViewScrollBWidth) Then
-            cellWidth = DataGridView2_TBC.Width - DataGridView2_TBC.Columns(0).Width - DataGridView2_TBC.Columns(2).Width - DataGridView2_TBC.Columns(3).Width - DataGriedViewScrollBWidth
+        If (DataGridView2.Width < DataGridView2.Columns(0).Width + DataGridView2.Columns(1).Width + DataGridView2.Columns(2).Width + DataGridView2.Columns(3).Width + DataGriedViewScrollBWidth) Then
+            cellWidth = DataGridView2.Width - DataGridView2.Columns(0).Width - DataGridView2.Columns(2).Width - DataGridView2.Columns(3).Width - DataGriedViewScrollBWidth
             If (maxWidth3 < cellWidth) Then
-                DataGridView2_TBC.Columns(1).Width = cellWidth
+                DataGridView2.Columns(1).Width = cellWidth
             Else
-                DataGridView2_TBC.Columns(1).Width = maxWidth3
+                DataGridView2.Columns(1).Width = maxWidth3
             End If
 
-            cellWidth = DataGridView2_TBC.Width - DataGridView2_TBC.Columns(1).Width - DataGridView2_TBC.Columns(2).Width - DataGridView2_TBC.Columns(3).Width - DataGriedViewScrollBWidth
+            cellWidth = DataGridView2.Width - DataGridView2.Columns(1).Width - DataGridView2.Columns(2).Width - DataGridView2.Columns(3).Width - DataGriedViewScrollBWidth
             If (maxWidth2 < cellWidth) Then
-                DataGridView2_TBC.Columns(0).Width = cellWidth
+                DataGridView2.Columns(0).Width = cellWidth
             Else
-                DataGridView2_TBC.Columns(0).Width = maxWidth2
+                DataGridView2.Columns(0).Width = maxWidth2
             End If
         End If
 
-        If (DataGridView1_TBC.RowCount < DataGriedViewScrollBWidth) Then
-            DataGridView1_TBC.RowCount = DataGriedViewScrollBWidth
-            DataGridView2_TBC.RowCount = DataGriedViewScrollBWidth
+        If (DataGridView1.RowCount < DataGriedViewScrollBWidth) Then
+            DataGridView1.RowCount = DataGriedViewScrollBWidth
+            DataGridView2.RowCount = DataGriedViewScrollBWidth
         End If
 
-        DataGridView1_TBC.ClearSelection()
-        DataGridView2_TBC.ClearSelection()
+        DataGridView1.ClearSelection()
+        DataGridView2.ClearSelection()
 
     End Sub
 
