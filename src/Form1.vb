@@ -380,8 +380,6 @@ Public Class Form1
                 Button5.Image = My.Resources.ajax_loader_2
 
                 Try
-                    Dim temp As String = System.Windows.Forms.Application.ExecutablePath.ToString
-
                     ' Each path is wrapped in double quotes so a path with spaces reaches the
                     ' fixer as one argument, e.g. "C:\my rec\a.ts" "D:\out\a.000.ts". psi is
                     ' reused for every row; only Arguments changes.
@@ -460,12 +458,10 @@ Public Class Form1
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
-        ' 結果
-        Dim result As Long
         Dim ProcId As Integer
 
         ' プロセスエントリ
-        Dim PE32 As PROCESSENTRY32 = CType(Nothing, PROCESSENTRY32)
+        Dim PE32 As PROCESSENTRY32 = Nothing
 
         ' プロセスリストのスナップショットを取得する
         Dim snap As Long
@@ -481,13 +477,11 @@ Public Class Form1
         ' プロセスリストの先頭のプロセスを取得する
         If (Process32First(snap, PE32) <> 0) Then
             ' プロセスを取得
-            Dim hexPid As String
             Dim peFile As String
             Do
                 ' Scans every process. The last one whose image name contains TsTimeKeeper.exe, in
                 ' any letter case, wins. If none matches, ProcId stays 0 when passed on.
-                hexPid = Hex(PE32.th32ProcessID)
-                peFile = PE32.szExeFile.ToString
+                peFile = PE32.szExeFile
 
                 If (0 <= peFile.IndexOf("TsTimeKeeper.exe", StringComparison.OrdinalIgnoreCase)) Then
 
@@ -501,7 +495,7 @@ Public Class Form1
         End If
 
         ' スナップショットのハンドルを解放する
-        result = CloseHandle(snap)
+        CloseHandle(snap)
 
         ' Only the running fixer is targeted here. bIsExecute stays set, and Button5's loop is not
         ' left from this handler.
@@ -528,7 +522,7 @@ Public Class Form1
            AndAlso (dragBoxFromMouseDown <> Rectangle.Empty _
            And Not dragBoxFromMouseDown.Contains(e.X, e.Y))) Then
 
-            Dim dropEffect = DataGridView1.DoDragDrop(
+            DataGridView1.DoDragDrop(
                 DataGridView1.Rows(rowIndexFromMouseDown),
                 DragDropEffects.Move)
         End If
@@ -693,7 +687,7 @@ Public Class Form1
             AndAlso (dragBoxFromMouseDown <> Rectangle.Empty _
                And Not dragBoxFromMouseDown.Contains(e.X, e.Y))) Then
 
-            Dim dropEffect = DataGridView1.DoDragDrop(
+            DataGridView1.DoDragDrop(
                 DataGridView1.Rows(rowIndexFromMouseDown),
                 DragDropEffects.Move)
         End If
