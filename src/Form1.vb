@@ -223,7 +223,7 @@ Public Class Form1
 
         ' With the default 494-pixel grid, 494 - 112 - 82 - 82 - 20 = 198. That is below 362, so
         ' column 0 falls back to its default width.
-        colWidth = DataGridView2.Width - DataGriedViewColum1Width - DataGriedViewColum2Width - DataGriedViewColum2Width - DataGriedViewScrollBWidth
+        colWidth = DataGridView2.Width - DataGriedViewColum1Width - DataGriedViewColum2Width - DataGriedViewColum3Width - DataGriedViewScrollBWidth
         If colWidth < DataGriedViewColum0Width Then
             DataGridView2.Columns(0).Width = DataGriedViewColum0Width
         Else
