@@ -347,7 +347,7 @@ Public Class Form1
         ListBox1.Items.Add("")
         ListColor.Add(0)    '黒
 
-        Dim dstPath As String
+        Dim dstFile As String
         Dim p As Process
         Dim psi As New ProcessStartInfo()
         p = New Process
@@ -367,8 +367,8 @@ Public Class Form1
                 ' Must be set before Process.Start. The output and error writers and Button6 all
                 ' write status to this row.
                 dgvRowIndex = i     ' Button4有効対策
-                Dim srcPath As String = DataGridView1(0, i).Value
-                dstPath = DataGridView2(0, i).Value
+                Dim srcFile As String = DataGridView1(0, i).Value
+                dstFile = DataGridView2(0, i).Value
                 If (0 < i) Then
                     DataGridView1.Rows(i - 1).Selected = False
                     DataGridView2.Rows(i - 1).Selected = False
@@ -383,7 +383,7 @@ Public Class Form1
                     ' Each path is wrapped in double quotes so a path with spaces reaches the
                     ' fixer as one argument, e.g. "C:\my rec\a.ts" "D:\out\a.000.ts". psi is
                     ' reused for every row; only Arguments changes.
-                    psi.Arguments = """" & srcPath & """ """ & dstPath & """"
+                    psi.Arguments = """" & srcFile & """ """ & dstFile & """"
 
                     p = Process.Start(psi)
 
