@@ -84,7 +84,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job1_StartListsTheTsFilesOfTheCommandLine()
+    Public Sub StartListsTheTsFilesOfTheCommandLine()
         Dim psi As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" ""{2}"" ""{3}"" ""{4}""", New Uri(GetType(Form1Tests).Assembly.CodeBase).LocalPath, F("b.ts"), F("notes.txt"), F("sub"), F("a.ts")))
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
@@ -97,7 +97,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job2_FolderButtonListsTheFoldersTsFiles()
+    Public Sub FolderButtonListsTheFoldersTsFiles()
         Open()
         DropFiles(form, F("notes.txt"), F("b.ts"))
         srcPath = dir
@@ -109,7 +109,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job3_FileButtonListsTheChosenTsFiles()
+    Public Sub FileButtonListsTheChosenTsFiles()
         Open()
         DropFiles(form, F("a.ts"))
         srcPath = dir
@@ -123,7 +123,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job4_DropOnTheFormReplacesAndOnTheGridAppends()
+    Public Sub DropOnTheFormReplacesAndOnTheGridAppends()
         Open()
         DropFiles(form, F("b.ts"), F("notes.txt"), F("sub"))
         DropFiles(form, F("a.ts"))
@@ -138,7 +138,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job5_ClearAllLeaves20BlankRows()
+    Public Sub ClearAllLeaves20BlankRows()
         Open()
         DropFiles(form, F("a.ts"), F("b.ts"))
         form.Button3.PerformClick()
@@ -150,7 +150,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job6_ClearSelectedRemovesTheRowFromBothLists()
+    Public Sub ClearSelectedRemovesTheRowFromBothLists()
         Open()
         DropFiles(form, F("a.ts"), F("b.ts"))
         form.DataGridView1.Rows(0).Selected = True
@@ -160,7 +160,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job7_HeaderClickSortsAscendingThenDescending()
+    Public Sub HeaderClickSortsAscendingThenDescending()
         Open()
         DropFiles(form, F("b.ts"), F("a.ts"))
         Dim headerClick As New DataGridViewCellMouseEventArgs(0, -1, 5, 5, New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
@@ -173,7 +173,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job8_DraggingARowMovesIt()
+    Public Sub DraggingARowMovesIt()
         Open()
         DropFiles(form, F("a.ts"), F("b.ts"))
         Dim grid As DataGridView = form.DataGridView1
@@ -193,7 +193,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job9_StartRunsTheFixerOnEachFile()
+    Public Sub StartRunsTheFixerOnEachFile()
         Open()
         DropFiles(form, F("a.ts"), F("b.ts"))
         Dim shown As New List(Of String)
@@ -215,7 +215,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job9_AnErrorLineOfTheFixerTurnsItsRowRed()
+    Public Sub AnErrorLineOfTheFixerTurnsItsRowRed()
         Open()
         DropFiles(form, F("a.ts"), F("b.ts"))
         File.Delete(F("b.ts"))
@@ -227,7 +227,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job9_AFixerThatCannotStartStopsTheBatch()
+    Public Sub AFixerThatCannotStartStopsTheBatch()
         Open()
         DropFiles(form, F("a.ts"), F("b.ts"))
         Dim path As String = Environment.GetEnvironmentVariable("PATH")
@@ -245,7 +245,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job10_ForceStopEndsTheFixerAndMarksTheRow()
+    Public Sub ForceStopEndsTheFixerAndMarksTheRow()
         Open()
         DropFiles(form, F("a.ts"), F("b.ts"))
         Dim closable As Boolean = True
@@ -269,7 +269,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job11_SettingsDialogSetsTheFolders()
+    Public Sub SettingsDialogSetsTheFolders()
         Dim outDir As String = F("sub")
         Open()
         DropFiles(form, F("a.ts"))
@@ -300,7 +300,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job12_VersionMessage()
+    Public Sub VersionMessage()
         Open()
         Dim message As String = Nothing
         Answer(Sub(d)
@@ -313,7 +313,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job13_FoldersAreSavedOnCloseAndReadBack()
+    Public Sub FoldersAreSavedOnCloseAndReadBack()
         Open()
         srcPath = dir
         dstPath = F("sub")
@@ -334,7 +334,7 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub Job14_ResizingGrowsTheGridsAndMovesTheButtons()
+    Public Sub ResizingGrowsTheGridsAndMovesTheButtons()
         Open()
         Dim gridWidth As Integer = form.DataGridView1.Width
         Dim gridHeight As Integer = form.DataGridView1.Height

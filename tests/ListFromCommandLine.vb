@@ -1,6 +1,7 @@
 ''' <summary>
-''' Job 1's test runs this as a process of its own, so that Form1_Load reads a command line that
-''' the test made: it shows Form1 and prints each listed row as source, date and output.
+''' StartListsTheTsFilesOfTheCommandLine runs this as a process of its own, so that Form1_Load
+''' reads a command line that the test made: it shows Form1 and prints each listed row as source,
+''' date and output.
 ''' </summary>
 Module ListFromCommandLine
     Sub Main()
